@@ -1180,7 +1180,7 @@ Public Class Form2
         Try
 
 
-            For Each thefile_s As IO.FileInfo In Comparer(Of String)(StringComparer.OrdinalIgnoreCase).GetFiles
+            For Each thefile_s As IO.FileInfo In New DirectoryInfo(Environment.GetCommandLineArgs()(1)).GetFiles
                 'Declare instance of SHFILEINFO used to retrieve file information
                 Dim shfi As NativeMethods.SHFILEINFO
                 shfi = New NativeMethods.SHFILEINFO()
