@@ -846,7 +846,7 @@ Public Class Form2
             ImageList1.ColorDepth = ColorDepth.Depth32Bit
             shfi = NativeMethods.GetInfoFromShell(fi.FullName)
 
-            If System.IO.File.ReadAllText(fi.FullName).Contains(TextBox1.Text.IndexOf(TextBox1.Text, 0, StringComparison.CurrentCultureIgnoreCase)) Then
+            If System.IO.File.ReadAllText(fi.FullName).IndexOf(TextBox1.Text, 0, StringComparison.CurrentCultureIgnoreCase) >= 0 Then
                 ListView1.SmallImageList = ImageList1
                 ImageList1.ColorDepth = ColorDepth.Depth32Bit
                 shfi = NativeMethods.GetInfoFromShell(fi.FullName)
