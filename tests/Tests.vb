@@ -117,7 +117,12 @@ Module Tests
     End Sub
 
     Sub Start()
-        Using form = Shown()
+        ' The program starts through My.MyApplication, whose OnCreateMainForm names the window.
+        Dim app = Activator.CreateInstance(GetType(Form2).Assembly.GetType("search_listview.My.MyApplication"))
+        Dim flags = BindingFlags.Instance Or BindingFlags.NonPublic
+        app.GetType().GetMethod("OnCreateMainForm", flags).Invoke(app, Nothing)
+        Using form = DirectCast(app.GetType().GetProperty("MainForm", flags).GetValue(app), Form2)
+            form.Show()
             Check(form.Text = Folder, "title " & form.Text)
             Check(Find(Of RadioButton)(form, "RadioButton1").Checked, "Directory not checked")
             Check(form.ActiveControl Is Find(Of TextBox)(form, "TextBox1"), "cursor not in the search box")
