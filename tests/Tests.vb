@@ -104,6 +104,10 @@ Module Tests
         Find(Of TextBox)(form, "TextBox1").Text = text
         Find(Of RadioButton)(form, If(subdirectories, "RadioButton2", "RadioButton1")).Checked = True
         Check(Dismissing(form, Sub() Find(Of Button)(form, button).PerformClick()) = 1, "no closing message")
+        Return Listed(form)
+    End Function
+
+    Function Listed(form As Form2) As List(Of String)
         Return Find(Of ListView)(form, "ListView1").Items.Cast(Of ListViewItem)().Select(Function(i) i.Text).ToList()
     End Function
 
@@ -228,8 +232,7 @@ Module Tests
         Using form = Shown()
             Find(Of TextBox)(form, "TextBox1").Text = "banana"
             form.ExtractIcon_1()
-            Dim items = Find(Of ListView)(form, "ListView1").Items.Cast(Of ListViewItem)().Select(Function(i) i.Text).ToList()
-            CheckListed(items, {"fruit.txt"}, {"other.txt"})
+            CheckListed(Listed(form), {"fruit.txt"}, {"other.txt"})
         End Using
     End Sub
 End Module
