@@ -160,6 +160,7 @@ Public Class Form2
             Next
 
             For Each f As String In PDFfiles
+                Try
 
                 Dim reader As New PdfReader(f.ToString())
                 PdfReader.unethicalreading = True
@@ -188,7 +189,10 @@ Public Class Form2
                     End If
                 End If
 
-
+                Catch ex As Exception
+                    ' An unreadable PDF is shown and passed over; the search goes on with the next.
+                    MsgBox(ex.Message)
+                End Try
 
             Next
             ' The same file can be added once by the text pass and again by the PDF pass; this
@@ -196,10 +200,9 @@ Public Class Form2
             remov()
         Catch ex As Exception
 
-            ' Any exception, such as an unreadable PDF or a denied folder, ends the whole search
-            ' here and is only written to the console. Items already added stay in the list, but
-            ' remov is not run.
-            Console.WriteLine(ex.Message)
+            ' Any other exception, such as a denied folder, ends the whole search here and is
+            ' shown.
+            MsgBox(ex.Message)
 
         End Try
 
@@ -207,10 +210,11 @@ Public Class Form2
 
     ''' <summary>
     ''' Always searches every file under the command-line folder, subfolders included, whatever is
-    ''' passed in fol. It has no handler of its own, so an error reading any file reaches
-    ''' Button1_Click.
+    ''' passed in fol. An error, such as a missing folder or a file that cannot be read, ends it
+    ''' and is shown.
     ''' </summary>
     Private Sub filetextall(ByVal fol As String)
+        Try
 
         Dim vrb As String
         vrb = Nothing
@@ -254,7 +258,9 @@ Public Class Form2
 
         Next
 
-
+        Catch ex As Exception
+            MsgBox(ex.Message)
+        End Try
     End Sub
 
     Sub FileFinder(ByVal dir As String)
@@ -333,6 +339,7 @@ Public Class Form2
             ' As in searw, only page 1 of each PDF is searched.
             Dim pagecounter As Integer = 1
             For Each f As String In PDFfiles
+                Try
 
                 Dim reader As New PdfReader(f.ToString())
                 PdfReader.unethicalreading = True
@@ -358,13 +365,17 @@ Public Class Form2
                     End If
                 End If
 
+                Catch ex As Exception
+                    ' As in searw, an unreadable PDF is shown and passed over.
+                    MsgBox(ex.Message)
+                End Try
             Next
 
             ' Drops repeated paths before the list is shown.
             remov()
         Catch ex As Exception
 
-            Debug.WriteLine(ex.Message)
+            MsgBox(ex.Message)
 
         End Try
 
@@ -1066,6 +1077,7 @@ Public Class Form2
 
 
     Private Sub pic()
+        Try
         Dim vrb As String
         vrb = Nothing
         If Environment.GetCommandLineArgs().Length > 1 Then
@@ -1094,7 +1106,9 @@ Public Class Form2
             lvItem.ImageIndex = ImageList1.Images.Count - 1
         Next
 
-
+        Catch ex As Exception
+            MsgBox(ex.Message)
+        End Try
     End Sub
 
     Public Sub GetFiles(strpath As String, ByRef lstfiles As List(Of String))

@@ -15,7 +15,7 @@ Module Tests
         WriteFiles()
         Dim passed = 0, failed = 0
         Dim all As Action() = {AddressOf Start, AddressOf SearchTextDirectory, AddressOf PdfPassReadsPageOneAndListsEachPathOnce,
-            AddressOf SearchTextSubdirectories, AddressOf SearchFilesDirectory, AddressOf SearchFilesSubdirectories,
+            AddressOf SearchTextSubdirectories, AddressOf SearchTextShowsUnreadableFilesAndGoesOn, AddressOf SearchFilesDirectory, AddressOf SearchFilesSubdirectories,
             AddressOf DoubleClickOpensFile, AddressOf DoubleClickWithNothingSelectedShowsError, AddressOf RightClickShowsShellMenu,
             AddressOf ReadPdfFileGivesPages, AddressOf ReadPdfFileWithNoTextOrNoFile, AddressOf ExtractIcon1MatchesSearchText}
         For Each test In all
@@ -100,10 +100,10 @@ Module Tests
     End Function
 
     ' Types text, picks the option and clicks the button; gives the listed texts.
-    Function Search(form As Form2, button As String, text As String, subdirectories As Boolean) As List(Of String)
+    Function Search(form As Form2, button As String, text As String, subdirectories As Boolean, Optional messages As Integer = 1) As List(Of String)
         Find(Of TextBox)(form, "TextBox1").Text = text
         Find(Of RadioButton)(form, If(subdirectories, "RadioButton2", "RadioButton1")).Checked = True
-        Check(Dismissing(form, Sub() Find(Of Button)(form, button).PerformClick()) = 1, "no closing message")
+        Check(Dismissing(form, Sub() Find(Of Button)(form, button).PerformClick()) = messages, "not " & messages & " messages")
         Return Listed(form)
     End Function
 
@@ -153,6 +153,25 @@ Module Tests
             CheckListed(Search(form, "Button1", "banana", True), {P("sub", "deep.pdf"), P("sub", "deep.txt"), P("fruit.txt"), P("menu.pdf")},
                         {P("other.txt"), P("pages.pdf")})
         End Using
+    End Sub
+
+    ' A PDF that cannot be read is shown and passed over; a file that cannot be read shows a message.
+    Sub SearchTextShowsUnreadableFilesAndGoesOn()
+        File.WriteAllText(P("broken.pdf"), "not a PDF")
+        Try
+            Using form = Shown()
+                Dim items = Search(form, "Button1", "banana", False, 2)
+                CheckListed(items, {P("fruit.txt"), P("menu.pdf")}, {})
+                Check(items.FindAll(Function(i) i = P("banana.pdf")).Count = 1, "banana.pdf not listed once")
+                CheckListed(Search(form, "Button1", "banana", True, 2), {P("sub", "deep.pdf"), P("sub", "deep.txt")}, {})
+                ' A link to a file since removed.
+                Diagnostics.Process.Start("ln", "-s " & P("gone") & " " & P("sub", "gone.txt")).WaitForExit()
+                Search(form, "Button1", "banana", True, 3)
+            End Using
+        Finally
+            File.Delete(P("broken.pdf"))
+            File.Delete(P("sub", "gone.txt"))
+        End Try
     End Sub
 
     Sub SearchFilesDirectory()
