@@ -140,9 +140,11 @@ Public Class Form2
                 ImageList1.ColorDepth = ColorDepth.Depth32Bit
                 shfi = NativeMethods.GetInfoFromShell(result.ToString)
                 li = DirectCast(Icon.FromHandle(shfi.hIcon).Clone(), Icon)
+                shfi.Dispose()
                 ImageList1.ColorDepth = ColorDepth.Depth32Bit
                 shfi = NativeMethods.GetInfoFromShell(result.ToString)
                 li = DirectCast(Icon.FromHandle(shfi.hIcon).Clone(), Icon)
+                shfi.Dispose()
                 If (ImageList1.Images.ContainsKey(result.ToString)) Then
                     ListView1.Items.Add(result.ToString, result.ToString)
 
@@ -166,6 +168,7 @@ Public Class Form2
                 PdfReader.unethicalreading = True
                 Dim strategy As ITextExtractionStrategy = New SimpleTextExtractionStrategy()
                 Dim currentText As String = PdfTextExtractor.GetTextFromPage(reader, pagecounter, strategy)
+                reader.Close()
                 If currentText.ToLower.Contains(TextBox1.Text.ToLower) Then
                     'get and display icons from selected file types
                     ImageList1.ColorDepth = ColorDepth.Depth32Bit
@@ -180,6 +183,7 @@ Public Class Form2
                         ' The view set here is replaced by Details once the caller finishes.
                         ListView1.View = View.SmallIcon
                         Dim fileIcontmp As Icon = DirectCast(Icon.FromHandle(shfi.hIcon).Clone(), Icon)
+                        shfi.Dispose()
                         ' Puts the form back to Normal from the Maximized state set in the
                         ' designer; this happens on every PDF match.
                         WindowState = FormWindowState.Normal
@@ -238,9 +242,11 @@ Public Class Form2
                 ImageList1.ColorDepth = ColorDepth.Depth32Bit
                 shfi = NativeMethods.GetInfoFromShell(f.ToString)
                 li = DirectCast(Icon.FromHandle(shfi.hIcon).Clone(), Icon)
+                shfi.Dispose()
                 ImageList1.ColorDepth = ColorDepth.Depth32Bit
                 shfi = NativeMethods.GetInfoFromShell(f.ToString)
                 li = DirectCast(Icon.FromHandle(shfi.hIcon).Clone(), Icon)
+                shfi.Dispose()
                 If (ImageList1.Images.ContainsKey(f.ToString)) Then
                     ListView1.Items.Add(f.ToString, f.ToString)
 
@@ -345,6 +351,7 @@ Public Class Form2
                 PdfReader.unethicalreading = True
                 Dim strategy As ITextExtractionStrategy = New SimpleTextExtractionStrategy()
                 Dim currentText As String = PdfTextExtractor.GetTextFromPage(reader, pagecounter, strategy)
+                reader.Close()
                 If currentText.ToLower.Contains(TextBox1.Text.ToLower) Then
                     ImageList1.ColorDepth = ColorDepth.Depth32Bit
 
@@ -358,6 +365,7 @@ Public Class Form2
                         ListView1.SmallImageList = ImageList1
                         ListView1.View = View.SmallIcon
                         Dim fileIcontmp As Icon = DirectCast(Icon.FromHandle(shfi.hIcon).Clone(), Icon)
+                        shfi.Dispose()
                         WindowState = FormWindowState.Normal
                         ImageList1.Images.Add(f.ToString(), fileIcontmp.Clone())
                         ListView1.Items.Add(f.ToString(), f.ToString())
@@ -762,6 +770,7 @@ Public Class Form2
         ' A missing file gives an empty list rather than an error.
         If File.Exists(fileName) Then
             Dim reader As New PdfReader(fileName)
+            Try
             For pageNumber As Integer = 1 To reader.NumberOfPages
                 Dim strategy As ITextExtractionStrategy = New SimpleTextExtractionStrategy()
                 Dim currentText As String = PdfTextExtractor.GetTextFromPage(reader, pageNumber, strategy)
@@ -771,9 +780,10 @@ Public Class Form2
                     result.Add(pageNumber)
                 End If
             Next
-            ' The reader is closed only when all pages are extracted; an exception part-way
-            ' through leaves it open.
+            Finally
+            ' The reader is closed also when an exception stops the extraction part-way through.
             reader.Close()
+            End Try
         End If
         Return result
     End Function
