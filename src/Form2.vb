@@ -390,9 +390,9 @@ Public Class Form2
     End Sub
 
     ''' <summary>
-    ''' Visits SourcePath and each subfolder in turn. Every exception ends up in the empty Catch at
-    ''' the end, including the DirectoryNotFoundException thrown for a missing folder, so the caller
-    ''' never sees a failure.
+    ''' Visits SourcePath and each subfolder in turn, reading the PDFs. Every exception ends up in
+    ''' the Catch at the end, including the DirectoryNotFoundException thrown for a missing folder,
+    ''' and is shown.
     ''' </summary>
     Sub rec1(ByVal SourcePath As String)
         Try
@@ -417,7 +417,7 @@ Public Class Form2
                 Next
                 Dim SourceFileInfo As FileInfo
 
-                For Each SourceFileInfo In SourceInfo.GetFiles("*", SearchOption.AllDirectories)
+                For Each SourceFileInfo In SourceInfo.GetFiles("*.pdf", SearchOption.AllDirectories)
                     Dim pagecounter As Integer = 1
 
                     Dim reader As New PdfReader(SourceFileInfo.FullName)
@@ -496,6 +496,7 @@ Public Class Form2
 
 
         Catch ex As Exception
+            MsgBox(ex.Message)
         End Try
     End Sub
 
@@ -814,7 +815,7 @@ Public Class Form2
                         Dim Text As String = "MARCO"
                         Dim NewPosition As Integer = Text.IndexOf("BAR", System.StringComparison.CurrentCultureIgnoreCase)
 
-                        If currentText.Contains(Text.IndexOf(TextBox1.Text, System.StringComparison.CurrentCultureIgnoreCase)) Then
+                        If currentText.IndexOf(TextBox1.Text, System.StringComparison.CurrentCultureIgnoreCase) >= 0 Then
                             Dim shfi1 As NativeMethods.SHFILEINFO
                             shfi1 = New NativeMethods.SHFILEINFO()
                             Dim fileIcon As Icon = System.Drawing.SystemIcons.WinLogo
@@ -1266,7 +1267,7 @@ Public Class Form2
                     End If
 
 
-                    If currentText.Contains(TextBox1.Text.IndexOf(TextBox1.Text, 0, StringComparison.CurrentCultureIgnoreCase)) Then
+                    If currentText.IndexOf(TextBox1.Text, 0, StringComparison.CurrentCultureIgnoreCase) >= 0 Then
 
                         Dim shfi1 As NativeMethods.SHFILEINFO
                         shfi1 = New NativeMethods.SHFILEINFO()

@@ -4,7 +4,7 @@ Imports System.Drawing
 Imports System.Runtime.InteropServices
 
 Public Class NativeMethods1
-    Const MAX_PATH As Integer = 256
+    Const MAX_PATH As Integer = 260
     Const NAMESIZE As Integer = 80
     Const SHGFI_ICON As Integer = &H100
     Private Structure SHFILEINFO
