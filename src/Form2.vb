@@ -13,12 +13,12 @@ Public Class Form2
     Private Sub Button1_Click(sender As Object, e As EventArgs) Handles Button1.Click
 
 
-        Dim vrb As String
-        vrb = Nothing
+        Dim startFolder As String
+        startFolder = Nothing
         ' Element 0 is the program path, so element 1 is the first real argument. Example: app.exe
-        ' "C:\Docs" gives vrb = "C:\Docs".
+        ' "C:\Docs" gives startFolder = "C:\Docs".
         If Environment.GetCommandLineArgs().Length > 1 Then
-            vrb = Environment.GetCommandLineArgs()(1)
+            startFolder = Environment.GetCommandLineArgs()(1)
         End If
         If RadioButton1.Checked = True Then
             Label2.Visible = True
@@ -47,7 +47,7 @@ Public Class Form2
             ListView1.Columns.Add("", -2)
             ' Adds files under the start folder and all its subfolders whose raw text contains the
             ' search text.
-            filetextall(vrb)
+            filetextall(startFolder)
 
             Label2.Visible = False
         End If
@@ -57,10 +57,10 @@ Public Class Form2
     Private Sub FileFindertext(ByVal dir As String)
 
 
-        Dim vrb As String
-        vrb = Nothing
+        Dim startFolder As String
+        startFolder = Nothing
         If Environment.GetCommandLineArgs().Length > 1 Then
-            vrb = Environment.GetCommandLineArgs()(1)
+            startFolder = Environment.GetCommandLineArgs()(1)
         End If
         Dim shfi As NativeMethods.SHFILEINFO
         shfi = New NativeMethods.SHFILEINFO()
@@ -113,14 +113,14 @@ Public Class Form2
         Try
 
             ListView1.Items.Clear()
-            Dim vrb As String
-            vrb = Nothing
+            Dim startFolder As String
+            startFolder = Nothing
             If Environment.GetCommandLineArgs().Length > 1 Then
-                vrb = Environment.GetCommandLineArgs()(1)
+                startFolder = Environment.GetCommandLineArgs()(1)
             End If
 
             Const WHAT As String = "*.pdf"
-            Dim PDFfiles As String() = System.IO.Directory.GetFiles(vrb, WHAT, SearchOption.TopDirectoryOnly)
+            Dim PDFfiles As String() = System.IO.Directory.GetFiles(startFolder, WHAT, SearchOption.TopDirectoryOnly)
             ' pagecounter is never increased here, so only page 1 of each PDF is extracted and
             ' searched.
             Dim pagecounter As Integer = 1
@@ -130,7 +130,7 @@ Public Class Form2
             ' The True argument makes FindInFiles ignore case, and SearchTopLevelOnly keeps it to
             ' the start folder. PDF content is searched separately below through iTextSharp
             ' extraction.
-            Dim results As ObjectModel.ReadOnlyCollection(Of String) = My.Computer.FileSystem.FindInFiles(vrb, TextBox1.Text, True, FileIO.SearchOption.SearchTopLevelOnly)
+            Dim results As ObjectModel.ReadOnlyCollection(Of String) = My.Computer.FileSystem.FindInFiles(startFolder, TextBox1.Text, True, FileIO.SearchOption.SearchTopLevelOnly)
 
             For Each result As String In results
                 Application.DoEvents()
@@ -220,16 +220,16 @@ Public Class Form2
     Private Sub filetextall(ByVal fol As String)
         Try
 
-        Dim vrb As String
-        vrb = Nothing
+        Dim startFolder As String
+        startFolder = Nothing
         If Environment.GetCommandLineArgs().Length > 1 Then
-            vrb = Environment.GetCommandLineArgs()(1)
+            startFolder = Environment.GetCommandLineArgs()(1)
         End If
         Dim shfi As NativeMethods.SHFILEINFO
         shfi = New NativeMethods.SHFILEINFO()
         Dim di As New IO.FileInfo(fol)
         Dim li As Icon
-        Dim PDFfiles As String() = System.IO.Directory.GetFiles(vrb, "*.*", IO.SearchOption.AllDirectories)
+        Dim PDFfiles As String() = System.IO.Directory.GetFiles(startFolder, "*.*", IO.SearchOption.AllDirectories)
         For Each f As String In PDFfiles
 
 
@@ -332,16 +332,16 @@ Public Class Form2
 
 
             ListView1.Items.Clear()
-            Dim vrb As String
-            vrb = Nothing
+            Dim startFolder As String
+            startFolder = Nothing
             If Environment.GetCommandLineArgs().Length > 1 Then
-                vrb = Environment.GetCommandLineArgs()(1)
+                startFolder = Environment.GetCommandLineArgs()(1)
             End If
 
             Const WHAT As String = "*.pdf"
 
 
-            Dim PDFfiles As String() = System.IO.Directory.GetFiles(vrb, WHAT, SearchOption.AllDirectories)
+            Dim PDFfiles As String() = System.IO.Directory.GetFiles(startFolder, WHAT, SearchOption.AllDirectories)
             ' As in searw, only page 1 of each PDF is searched.
             Dim pagecounter As Integer = 1
             For Each f As String In PDFfiles
@@ -505,14 +505,14 @@ Public Class Form2
         ' non-PDF or unreadable file does not stop the loop.
         On Error Resume Next
 
-        Dim vrb As String
-        vrb = Nothing
+        Dim startFolder As String
+        startFolder = Nothing
         If Environment.GetCommandLineArgs().Length > 1 Then
-            vrb = Environment.GetCommandLineArgs()(1)
+            startFolder = Environment.GetCommandLineArgs()(1)
         End If
 
-        Dim vfol As String = (vrb)
-        Dim PDFfiles As String() = System.IO.Directory.GetFiles(vrb, "*.pdf", SearchOption.AllDirectories)
+        Dim vfol As String = (startFolder)
+        Dim PDFfiles As String() = System.IO.Directory.GetFiles(startFolder, "*.pdf", SearchOption.AllDirectories)
         Dim pagecounter As Integer = 1
         Dim di As New IO.DirectoryInfo(vfol)
         Dim searchText As String = TextBox1.Text
@@ -527,7 +527,7 @@ Public Class Form2
                 ListView1.Items.Add(fi.FullName)
 
             Else
-                GetFiles1(vrb)
+                GetFiles1(startFolder)
             End If
         Next
         'check on same search text
@@ -537,7 +537,7 @@ Public Class Form2
 
                 ListView1.Items.Add(fi.FullName)
             Else
-                GetFiles1(vrb)
+                GetFiles1(startFolder)
             End If
         Next
     End Sub
@@ -589,10 +589,10 @@ Public Class Form2
 
     Private Sub Form1_Load(sender As Object, e As EventArgs) Handles MyBase.Load
         Try
-            Dim vrb As String
-            vrb = Nothing
+            Dim startFolder As String
+            startFolder = Nothing
             If Environment.GetCommandLineArgs().Length > 1 Then
-                vrb = Environment.GetCommandLineArgs()(1)
+                startFolder = Environment.GetCommandLineArgs()(1)
             End If
             ' Create a new borderless panel where you can move the listView inside it
             Dim pnl = New Panel()
@@ -620,14 +620,14 @@ Public Class Form2
             ' The form opens Normal in place of the Maximized state set in the designer, and the
             ' title shows the folder being searched.
             WindowState = FormWindowState.Normal
-            Me.Text = vrb
+            Me.Text = startFolder
             ' The Directory option is checked by default, so a first search looks only at the
             ' start folder.
             RadioButton1.Checked = True
             TextBox1.Select()
             WindowState = FormWindowState.Normal
             TextBox1.Select()
-            Me.Text = vrb
+            Me.Text = startFolder
             RadioButton1.Checked = True
             Label2.Visible = False
             ListView1.ShowItemToolTips = True
@@ -648,14 +648,14 @@ Public Class Form2
             Dim li As Icon
             Dim dirInfo1 As System.IO.DirectoryInfo
             ListView1.Items.Clear()
-            Dim vrb As String
-            vrb = Nothing
+            Dim startFolder As String
+            startFolder = Nothing
             If Environment.GetCommandLineArgs().Length > 1 Then
-                vrb = Environment.GetCommandLineArgs()(1)
+                startFolder = Environment.GetCommandLineArgs()(1)
             End If
 
             ListView1.View = View.List
-            dirInfo1 = New DirectoryInfo(vrb)
+            dirInfo1 = New DirectoryInfo(startFolder)
             'Loop through directory information with a file extension
             'which is matching the search text
             Dim filei As IO.FileInfo
@@ -699,12 +699,12 @@ Public Class Form2
             Dim shfi As NativeMethods.SHFILEINFO
             shfi = New NativeMethods.SHFILEINFO()
             Dim li As Icon
-            Dim vrb As String
-            vrb = Nothing
+            Dim startFolder As String
+            startFolder = Nothing
             If Environment.GetCommandLineArgs().Length > 1 Then
-                vrb = Environment.GetCommandLineArgs()(1)
+                startFolder = Environment.GetCommandLineArgs()(1)
             End If
-            Dim appLocationInfo1 As IO.DirectoryInfo = New System.IO.DirectoryInfo(vrb)
+            Dim appLocationInfo1 As IO.DirectoryInfo = New System.IO.DirectoryInfo(startFolder)
             ListView1.View = View.List
 
             Dim searchText As String = TextBox1.Text
@@ -790,13 +790,13 @@ Public Class Form2
     End Function
 
     Private Sub itera(opt As String)
-        Dim vrb As String
-        vrb = Nothing
+        Dim startFolder As String
+        startFolder = Nothing
         ListView1.View = View.List
         If Environment.GetCommandLineArgs().Length > 1 Then
-            vrb = Environment.GetCommandLineArgs()(1)
+            startFolder = Environment.GetCommandLineArgs()(1)
         End If
-        Dim fol As New IO.DirectoryInfo(vrb)
+        Dim fol As New IO.DirectoryInfo(startFolder)
 
         ' opt is converted to a SearchOption: "0" gives TopDirectoryOnly and "1" gives
         ' AllDirectories. Any other text either throws or gives an undefined option.
@@ -855,12 +855,12 @@ Public Class Form2
         Dim shfi As NativeMethods.SHFILEINFO
         shfi = New NativeMethods.SHFILEINFO()
         Dim li As Icon
-        Dim vrb As String
-        vrb = Nothing
+        Dim startFolder As String
+        startFolder = Nothing
         If Environment.GetCommandLineArgs().Length > 1 Then
-            vrb = Environment.GetCommandLineArgs()(1)
+            startFolder = Environment.GetCommandLineArgs()(1)
         End If
-        Dim dirInfo As New System.IO.DirectoryInfo(vrb)
+        Dim dirInfo As New System.IO.DirectoryInfo(startFolder)
         ListView1.View = View.SmallIcon
 
         Dim searchText As String = TextBox1.Text
@@ -906,10 +906,10 @@ Public Class Form2
     End Sub
 
     Public Sub ExtractAssociatedIconEx1()
-        Dim vrb As String
-        vrb = Nothing
+        Dim startFolder As String
+        startFolder = Nothing
         If Environment.GetCommandLineArgs().Length > 1 Then
-            vrb = Environment.GetCommandLineArgs()(1)
+            startFolder = Environment.GetCommandLineArgs()(1)
         End If
         Try
             ' Both branches search all subfolders, so the radio button does not change the result
@@ -928,7 +928,7 @@ Public Class Form2
                 Dim li As Icon
                 Dim shfi As NativeMethods.SHFILEINFO
                 shfi = New NativeMethods.SHFILEINFO()
-                dirInfo1 = New DirectoryInfo(vrb)
+                dirInfo1 = New DirectoryInfo(startFolder)
                 'Loop through directory information with a file extension
                 'which is matching the search text
                 For Each filei In dirInfo1.GetFiles("*" + TextBox1.Text + "*", SearchOption.AllDirectories)
@@ -975,7 +975,7 @@ Public Class Form2
                 Dim li As Icon
                 Dim shfi As NativeMethods.SHFILEINFO
                 shfi = New NativeMethods.SHFILEINFO()
-                dirInfo1 = New DirectoryInfo(vrb)
+                dirInfo1 = New DirectoryInfo(startFolder)
                 'Loop through directory information with a file extension
                 'which is matching the search text
                 For Each filei In dirInfo1.GetFiles("*" + TextBox1.Text + "*", SearchOption.AllDirectories)
@@ -1021,10 +1021,10 @@ Public Class Form2
     End Sub
 
     Public Sub ExtractAssociatedIconEx()
-        Dim vrb As String
-        vrb = Nothing
+        Dim startFolder As String
+        startFolder = Nothing
         If Environment.GetCommandLineArgs().Length > 1 Then
-            vrb = Environment.GetCommandLineArgs()(1)
+            startFolder = Environment.GetCommandLineArgs()(1)
         End If
         Try
             ' Only the Directory option does anything here; with RadioButton2 checked the list is
@@ -1040,7 +1040,7 @@ Public Class Form2
                 Dim li As Icon
                 Dim shfi As NativeMethods.SHFILEINFO
                 shfi = New NativeMethods.SHFILEINFO()
-                dirInfo1 = New DirectoryInfo(vrb)
+                dirInfo1 = New DirectoryInfo(startFolder)
 
                 'Loop through directory information with a file extension
                 'which is matching the search text
@@ -1089,17 +1089,17 @@ Public Class Form2
 
     Private Sub pic()
         Try
-        Dim vrb As String
-        vrb = Nothing
+        Dim startFolder As String
+        startFolder = Nothing
         If Environment.GetCommandLineArgs().Length > 1 Then
-            vrb = Environment.GetCommandLineArgs()(1)
+            startFolder = Environment.GetCommandLineArgs()(1)
         End If
 
         'Store the folder path in string veFol
-        Dim veFol As String = vrb
+        Dim veFol As String = startFolder
 
         'Declare an instance of DirectoryInfo class represents the folder path store by string variable
-        Dim di As New DirectoryInfo(vrb)
+        Dim di As New DirectoryInfo(startFolder)
         Dim dict As New Dictionary(Of String, Integer)
         ' Only direct subfolders are matched; their own subfolders are not searched.
         For Each diri As DirectoryInfo In di.EnumerateDirectories("*" + TextBox1.Text + "*", SearchOption.TopDirectoryOnly)
@@ -1135,15 +1135,15 @@ Public Class Form2
             Dim li As Icon
 
             ListView1.Items.Clear()
-            Dim vrb As String
-            vrb = Nothing
+            Dim startFolder As String
+            startFolder = Nothing
             If Environment.GetCommandLineArgs().Length > 1 Then
-                vrb = Environment.GetCommandLineArgs()(1)
+                startFolder = Environment.GetCommandLineArgs()(1)
             End If
 
             ListView1.View = View.List
 
-            dirInfo1 = New DirectoryInfo(vrb)
+            dirInfo1 = New DirectoryInfo(startFolder)
 
             'Loop through directory information with a file extension
             'which is matching the search text
@@ -1182,10 +1182,10 @@ Public Class Form2
     Private Sub ListView1_MouseDoubleClick(sender As Object, e As MouseEventArgs) Handles ListView1.MouseDoubleClick
         Try
 
-            Dim vrb As String
-            vrb = Nothing
+            Dim startFolder As String
+            startFolder = Nothing
             If Environment.GetCommandLineArgs().Length > 1 Then
-                vrb = Environment.GetCommandLineArgs()(1)
+                startFolder = Environment.GetCommandLineArgs()(1)
             End If
             ' With no selected item this throws, and the Catch below shows the message.
             Dim fileName = ListView1.SelectedItems(0).Text
@@ -1193,7 +1193,7 @@ Public Class Form2
             ' item holding a full path opens as is, for example "C:\Docs" + "C:\Docs\a.txt" gives
             ' "C:\Docs\a.txt". An item holding only a name, such as a folder added by pic, is
             ' joined to the start folder.
-            Process.Start(Path.Combine(vrb, fileName))
+            Process.Start(Path.Combine(startFolder, fileName))
 
         Catch ex As Exception
             MsgBox(ex.Message)
@@ -1227,14 +1227,14 @@ Public Class Form2
     Private Sub Button4_Click(sender As Object, e As EventArgs)
         ListView1.Items.Clear()
 
-        Dim vrb As String
-        vrb = Nothing
+        Dim startFolder As String
+        startFolder = Nothing
         If Environment.GetCommandLineArgs().Length > 1 Then
-            vrb = Environment.GetCommandLineArgs()(1)
+            startFolder = Environment.GetCommandLineArgs()(1)
         End If
         ' The True argument makes FindInFiles ignore case. Only the start folder is searched and
         ' no icons are added.
-        Dim results As ObjectModel.ReadOnlyCollection(Of String) = My.Computer.FileSystem.FindInFiles(vrb, TextBox1.Text, True, FileIO.SearchOption.SearchTopLevelOnly)
+        Dim results As ObjectModel.ReadOnlyCollection(Of String) = My.Computer.FileSystem.FindInFiles(startFolder, TextBox1.Text, True, FileIO.SearchOption.SearchTopLevelOnly)
         For Each result As String In results
             ListView1.Items.Add(result)
         Next
@@ -1244,12 +1244,12 @@ Public Class Form2
         ' Errors are skipped statement by statement here as well, so files PdfReader cannot open
         ' are passed over.
         On Error Resume Next
-        Dim vrb As String
-        vrb = Nothing
+        Dim startFolder As String
+        startFolder = Nothing
         If Environment.GetCommandLineArgs().Length > 1 Then
-            vrb = Environment.GetCommandLineArgs()(1)
+            startFolder = Environment.GetCommandLineArgs()(1)
         End If
-        Dim fol As New IO.DirectoryInfo(vrb)
+        Dim fol As New IO.DirectoryInfo(startFolder)
         Dim arfii As IO.FileInfo() = fol.GetFiles("*.*")
 
         For Each fii As IO.FileInfo In arfii
@@ -1301,10 +1301,10 @@ Public Class Form2
     Private Sub ListView1_MouseUp(sender As Object, e As MouseEventArgs) Handles ListView1.MouseUp
         ' Only a right button release with a selected item shows the shell menu.
         If e.Button = MouseButtons.Right AndAlso ListView1.SelectedItems.Count > 0 Then
-            Dim vrb As String
-            vrb = Nothing
+            Dim startFolder As String
+            startFolder = Nothing
             If Environment.GetCommandLineArgs().Length > 1 Then
-                vrb = Environment.GetCommandLineArgs()(1)
+                startFolder = Environment.GetCommandLineArgs()(1)
             End If
             Dim fileName = ListView1.SelectedItems(0).Text
             ' ShowFileMenu If file is selected
@@ -1312,7 +1312,7 @@ Public Class Form2
             Dim arrFI(0) As System.IO.FileInfo
             ' The same Path.Combine rule applies here: a full path stays as it is, and a bare name
             ' is joined to the start folder.
-            arrFI(0) = New System.IO.FileInfo(Path.Combine(vrb, fileName))
+            arrFI(0) = New System.IO.FileInfo(Path.Combine(startFolder, fileName))
             ' The menu opens at the top-left corner of the form's client area, not at the mouse
             ' position.
             ctxMenu.ShowContextMenu(arrFI, Me.PointToScreen(New Point(0, 0)))
