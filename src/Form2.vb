@@ -27,7 +27,7 @@ Public Class Form2
             ' blocking work begins.
             Label2.Refresh()
 
-            searw()
+            SearchTextInDirectory()
             ListView1.View = View.Details
             ListView1.HeaderStyle = ColumnHeaderStyle.None
             ListView1.FullRowSelect = True
@@ -40,7 +40,7 @@ Public Class Form2
             Label2.Text = "Searching..."
             Label2.Refresh()
 
-            searw1()
+            SearchPdfsInSubdirectories()
             ListView1.View = View.Details
             ListView1.HeaderStyle = ColumnHeaderStyle.None
             ListView1.FullRowSelect = True
@@ -109,7 +109,7 @@ Public Class Form2
         Next
     End Sub
 
-    Private Sub searw()
+    Private Sub SearchTextInDirectory()
         Try
 
             ListView1.Items.Clear()
@@ -201,7 +201,7 @@ Public Class Form2
             Next
             ' The same file can be added once by the text pass and again by the PDF pass; this
             ' call leaves one entry per path.
-            remov()
+            RemoveDuplicates()
         Catch ex As Exception
 
             ' Any other exception, such as a denied folder, ends the whole search here and is
@@ -229,8 +229,8 @@ Public Class Form2
         shfi = New NativeMethods.SHFILEINFO()
         Dim di As New IO.FileInfo(fol)
         Dim li As Icon
-        Dim PDFfiles As String() = System.IO.Directory.GetFiles(startFolder, "*.*", IO.SearchOption.AllDirectories)
-        For Each f As String In PDFfiles
+        Dim allFiles As String() = System.IO.Directory.GetFiles(startFolder, "*.*", IO.SearchOption.AllDirectories)
+        For Each f As String In allFiles
 
 
             ' The case-insensitive check here is the same as in FileFindertext.
@@ -327,7 +327,7 @@ Public Class Form2
 
     End Sub
 
-    Private Sub searw1()
+    Private Sub SearchPdfsInSubdirectories()
         Try
 
 
@@ -342,7 +342,7 @@ Public Class Form2
 
 
             Dim PDFfiles As String() = System.IO.Directory.GetFiles(startFolder, WHAT, SearchOption.AllDirectories)
-            ' As in searw, only page 1 of each PDF is searched.
+            ' As in SearchTextInDirectory, only page 1 of each PDF is searched.
             Dim pagecounter As Integer = 1
             For Each f As String In PDFfiles
                 Try
@@ -374,13 +374,13 @@ Public Class Form2
                 End If
 
                 Catch ex As Exception
-                    ' As in searw, an unreadable PDF is shown and passed over.
+                    ' As in SearchTextInDirectory, an unreadable PDF is shown and passed over.
                     MsgBox(ex.Message)
                 End Try
             Next
 
             ' Drops repeated paths before the list is shown.
-            remov()
+            RemoveDuplicates()
         Catch ex As Exception
 
             MsgBox(ex.Message)
@@ -394,7 +394,7 @@ Public Class Form2
     ''' the Catch at the end, including the DirectoryNotFoundException thrown for a missing folder,
     ''' and is shown.
     ''' </summary>
-    Sub rec1(ByVal SourcePath As String)
+    Sub SearchPdfsRecursively(ByVal SourcePath As String)
         Try
             Application.DoEvents()
 
@@ -411,7 +411,7 @@ Public Class Form2
 
                     'for each sub-directory in the source directory, make a recursive call to the method itself
                     'and pass in the path of each sub-directory
-                    rec1(SourceDirInfo.FullName)
+                    SearchPdfsRecursively(SourceDirInfo.FullName)
 
                     'Get an array of files in the source directory, loop thru them
                 Next
@@ -485,7 +485,7 @@ Public Class Form2
 
                 Next
 
-                remov()
+                RemoveDuplicates()
 
             Else
 
@@ -500,7 +500,7 @@ Public Class Form2
         End Try
     End Sub
 
-    Private Sub txt()
+    Private Sub SearchFileText()
         ' On Error Resume Next skips any failing statement and carries on with the next one, so a
         ' non-PDF or unreadable file does not stop the loop.
         On Error Resume Next
@@ -583,11 +583,11 @@ Public Class Form2
         ListView1.FullRowSelect = True
         ListView1.Columns.Add("", -2)
         ' Then adds folders directly under the start folder whose names contain the search text.
-        pic()
+        FindFolders()
         MsgBox("End of search. Thank you")
     End Sub
 
-    Private Sub Form1_Load(sender As Object, e As EventArgs) Handles MyBase.Load
+    Private Sub Form2_Load(sender As Object, e As EventArgs) Handles MyBase.Load
         Try
             Dim startFolder As String
             startFolder = Nothing
@@ -704,7 +704,7 @@ Public Class Form2
             If Environment.GetCommandLineArgs().Length > 1 Then
                 startFolder = Environment.GetCommandLineArgs()(1)
             End If
-            Dim appLocationInfo1 As IO.DirectoryInfo = New System.IO.DirectoryInfo(startFolder)
+            Dim startFolderInfo As IO.DirectoryInfo = New System.IO.DirectoryInfo(startFolder)
             ListView1.View = View.List
 
             Dim searchText As String = TextBox1.Text
@@ -712,7 +712,7 @@ Public Class Form2
             'which is matching the search text
 
             Dim filesInfo1 As IO.FileInfo
-            For Each filesInfo1 In appLocationInfo1.GetFiles("*", SearchOption.AllDirectories)
+            For Each filesInfo1 In startFolderInfo.GetFiles("*", SearchOption.AllDirectories)
                 ImageList1.ColorDepth = ColorDepth.Depth32Bit
                 shfi = NativeMethods.GetInfoFromShell(filesInfo1.FullName)
                 ' This check matches case exactly, unlike the lower-cased checks in the Search
@@ -761,11 +761,11 @@ Public Class Form2
 
 
     ''' <summary>
-    ''' Returns the 1-based numbers of the pages whose extracted text contains searthText, matching
+    ''' Returns the 1-based numbers of the pages whose extracted text contains searchText, matching
     ''' case. Example: a hit on pages 2 and 5 of a six-page file gives {2, 5}.
     ''' </summary>
     Public Function ReadPdfFile(ByVal fileName As String,
-                              ByVal searthText As String) As List(Of Integer)
+                              ByVal searchText As String) As List(Of Integer)
         Dim result As List(Of Integer) = New List(Of Integer)()
 
         ' A missing file gives an empty list rather than an error.
@@ -777,7 +777,7 @@ Public Class Form2
                 Dim currentText As String = PdfTextExtractor.GetTextFromPage(reader, pageNumber, strategy)
 
                 ' A Nothing or empty search text never matches, so the result is empty.
-                If Not String.IsNullOrEmpty(searthText) AndAlso currentText.Contains(searthText) Then
+                If Not String.IsNullOrEmpty(searchText) AndAlso currentText.Contains(searchText) Then
                     result.Add(pageNumber)
                 End If
             Next
@@ -789,7 +789,7 @@ Public Class Form2
         Return result
     End Function
 
-    Private Sub itera(opt As String)
+    Private Sub SearchPdfs(opt As String)
         Dim startFolder As String
         startFolder = Nothing
         ListView1.View = View.List
@@ -1087,7 +1087,7 @@ Public Class Form2
     End Sub
 
 
-    Private Sub pic()
+    Private Sub FindFolders()
         Try
         Dim startFolder As String
         startFolder = Nothing
@@ -1191,8 +1191,8 @@ Public Class Form2
             Dim fileName = ListView1.SelectedItems(0).Text
             ' Path.Combine returns its second argument unchanged when that argument is rooted. An
             ' item holding a full path opens as is, for example "C:\Docs" + "C:\Docs\a.txt" gives
-            ' "C:\Docs\a.txt". An item holding only a name, such as a folder added by pic, is
-            ' joined to the start folder.
+            ' "C:\Docs\a.txt". An item holding only a name, such as a folder added by FindFolders,
+            ' is joined to the start folder.
             Process.Start(Path.Combine(startFolder, fileName))
 
         Catch ex As Exception
@@ -1240,7 +1240,7 @@ Public Class Form2
         Next
     End Sub
 
-    Private Sub itera()
+    Private Sub SearchPdfs()
         ' Errors are skipped statement by statement here as well, so files PdfReader cannot open
         ' are passed over.
         On Error Resume Next
@@ -1334,7 +1334,7 @@ Public Class Form2
     ''' Each item is compared with all later ones, so the cost grows with the square of the item
     ''' count.
     ''' </summary>
-    Private Sub remov()
+    Private Sub RemoveDuplicates()
         ' Loop through and compare each item in the ListView to the next item in the collection.
         ' Start at zero to get the first item in the Items collection.
         Dim i As Integer
