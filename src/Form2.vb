@@ -172,7 +172,6 @@ Public Class Form2
                 If currentText.ToLower.Contains(TextBox1.Text.ToLower) Then
                     'get and display icons from selected file types
                     ImageList1.ColorDepth = ColorDepth.Depth32Bit
-                    Dim fileIcon As Icon = System.Drawing.SystemIcons.WinLogo
                     shfi = NativeMethods.GetInfoFromShell(f.ToString())
                     ' A PDF is listed only when the shell returns an icon for it; with no icon it
                     ' is left out of the list.
@@ -357,7 +356,6 @@ Public Class Form2
 
                     Dim shfi As NativeMethods.SHFILEINFO
                     shfi = New NativeMethods.SHFILEINFO()
-                    Dim fileIcon As Icon = System.Drawing.SystemIcons.WinLogo
                     shfi = NativeMethods.GetInfoFromShell(f.ToString())
                     If shfi.hIcon <> IntPtr.Zero Then
                         'Load the icons to the Image list
@@ -400,7 +398,6 @@ Public Class Form2
 
             Dim SourceInfo As New DirectoryInfo(SourcePath)
 
-            Dim SourceLen As Integer = SourcePath.LastIndexOf("\")
             If SourceInfo.Exists Then
 
 
@@ -425,14 +422,11 @@ Public Class Form2
                     Dim currentText As String = PdfTextExtractor.GetTextFromPage(reader, pagecounter, strategy)
                     Dim shfi As NativeMethods.SHFILEINFO
                     shfi = New NativeMethods.SHFILEINFO()
-                    Dim fileIcon As Icon = System.Drawing.SystemIcons.WinLogo
 
                     shfi = NativeMethods.GetInfoFromShell(SourceFileInfo.FullName)
                     While pagecounter <= reader.NumberOfPages
 
                         ImageList1.ColorDepth = ColorDepth.Depth32Bit
-                        Dim Text As String = "MARCO"
-                        Dim NewPosition As Integer = Text.IndexOf("BAR", System.StringComparison.CurrentCultureIgnoreCase)
 
                         If currentText.Contains(TextBox1.Text) Then
 
@@ -511,10 +505,8 @@ Public Class Form2
             startFolder = Environment.GetCommandLineArgs()(1)
         End If
 
-        Dim vfol As String = (startFolder)
-        Dim PDFfiles As String() = System.IO.Directory.GetFiles(startFolder, "*.pdf", SearchOption.AllDirectories)
         Dim pagecounter As Integer = 1
-        Dim di As New IO.DirectoryInfo(vfol)
+        Dim di As New IO.DirectoryInfo(startFolder)
         Dim searchText As String = TextBox1.Text
         Dim aryFi As IO.FileInfo() = di.GetFiles
         For Each fi As IO.FileInfo In aryFi
@@ -723,8 +715,6 @@ Public Class Form2
                     shfi = NativeMethods.GetInfoFromShell(filesInfo1.FullName)
 
 
-                    Dim fileIcon As Icon = System.Drawing.SystemIcons.WinLogo
-                    Dim li0 As ListViewItem = New ListViewItem((Space(1)) + filesInfo1.FullName, 1)
                     li = DirectCast(Icon.FromHandle(shfi.hIcon).Clone(), Icon)
 
                     If (ImageList1.Images.ContainsKey(filesInfo1.FullName)) Then
@@ -743,7 +733,6 @@ Public Class Form2
                             ListView1.Items.Add(filesInfo1.FullName)
                         End If
                     End If
-                    li0.ImageKey = (filesInfo1.Extension)
 
 
                     Application.DoEvents()
@@ -805,20 +794,16 @@ Public Class Form2
         For Each fii As IO.FileInfo In arfii
             ' The comparison is case-sensitive, so a file ending in ".PDF" is skipped.
             If fii.Extension = ".pdf" Then
-                Dim output As List(Of Integer) = New List(Of Integer)()
                 If File.Exists(fii.FullName) Then
                     Dim reader As New PdfReader(fii.FullName)
 
                     For pageNumber As Integer = 1 To reader.NumberOfPages
                         ImageList1.ColorDepth = ColorDepth.Depth32Bit 'ImageList1 ColorDepth at 32bit        
                         Dim currentText As String = PdfTextExtractor.GetTextFromPage(reader, pageNumber, New SimpleTextExtractionStrategy)
-                        Dim Text As String = "MARCO"
-                        Dim NewPosition As Integer = Text.IndexOf("BAR", System.StringComparison.CurrentCultureIgnoreCase)
 
                         If currentText.IndexOf(TextBox1.Text, System.StringComparison.CurrentCultureIgnoreCase) >= 0 Then
                             Dim shfi1 As NativeMethods.SHFILEINFO
                             shfi1 = New NativeMethods.SHFILEINFO()
-                            Dim fileIcon As Icon = System.Drawing.SystemIcons.WinLogo
                             shfi1 = NativeMethods.GetInfoFromShell(fii.FullName)
                             If shfi1.hIcon <> IntPtr.Zero Then
                                 'Load the icons to the Image list
@@ -868,12 +853,10 @@ Public Class Form2
             ImageList1.ColorDepth = ColorDepth.Depth32Bit
             shfi = NativeMethods.GetInfoFromShell(fi.FullName)
 
-            If System.IO.File.ReadAllText(fi.FullName).IndexOf(TextBox1.Text, 0, StringComparison.CurrentCultureIgnoreCase) >= 0 Then
+            If System.IO.File.ReadAllText(fi.FullName).IndexOf(searchText, 0, StringComparison.CurrentCultureIgnoreCase) >= 0 Then
                 ListView1.SmallImageList = ImageList1
                 ImageList1.ColorDepth = ColorDepth.Depth32Bit
                 shfi = NativeMethods.GetInfoFromShell(fi.FullName)
-                Dim fileIcon As Icon = System.Drawing.SystemIcons.WinLogo
-                Dim li0 As ListViewItem = New ListViewItem((Space(1)) + fi.FullName, 1)
                 li = DirectCast(Icon.FromHandle(shfi.hIcon).Clone(), Icon)
 
                 If (ImageList1.Images.ContainsKey(fi.FullName)) Then
@@ -893,7 +876,6 @@ Public Class Form2
 
                 End If
 
-                li0.ImageKey = (fi.Extension)
 
                 Application.DoEvents()
 
@@ -1095,8 +1077,6 @@ Public Class Form2
             startFolder = Environment.GetCommandLineArgs()(1)
         End If
 
-        'Store the folder path in string veFol
-        Dim veFol As String = startFolder
 
         'Declare an instance of DirectoryInfo class represents the folder path store by string variable
         Dim di As New DirectoryInfo(startFolder)
@@ -1254,7 +1234,6 @@ Public Class Form2
 
         For Each fii As IO.FileInfo In arfii
 
-            Dim output As List(Of Integer) = New List(Of Integer)()
             If File.Exists(fii.FullName) Then
                 Dim reader As New PdfReader(fii.FullName)
 
@@ -1271,7 +1250,6 @@ Public Class Form2
 
                         Dim shfi1 As NativeMethods.SHFILEINFO
                         shfi1 = New NativeMethods.SHFILEINFO()
-                        Dim fileIcon As Icon = System.Drawing.SystemIcons.WinLogo
                         shfi1 = NativeMethods.GetInfoFromShell(fii.FullName)
                         If shfi1.hIcon <> IntPtr.Zero Then
                             'Load the icons to the Image list
